@@ -99,10 +99,10 @@ Namespace ASP
             parameterContainer.Controls(2).RenderControl(__w)
             __w.Write(vbCrLf & "    <script type=""text/javascript"" src=""../jqueryui/js/jquery-1.9.0.js""></script>" & vbCrLf & "    <script type=""text/javascript"" src=""../jqueryui/js/jquery-ui-1.10.0.custom.js""></script>" & vbCrLf & "    ")
             parameterContainer.Controls(3).RenderControl(__w)
-            ' Resource chunks are written back to back. The first runs from 0 to 7108, the next
-            ' from 7108 to 7622, and the last from 7622 for 3330 characters. Inserting or resizing
+            ' Resource chunks are written back to back. The first runs from 0 to 121, the next
+            ' from 121 to 430, and the last from 430 for 484 characters. Inserting or resizing
             ' text shifts every later offset.
-            Me.WriteUTF8ResourceString(__w, 0, 7108, True)
+            Me.WriteUTF8ResourceString(__w, 0, 121, True)
             ' The module value sits inside a single-quoted script string, so it is
             ' JavaScript-encoded to stop quotes or line breaks from ending the literal. A missing
             ' parameter encodes to an empty string, fails the 'NSPB' test and falls back to the
@@ -114,13 +114,13 @@ Namespace ASP
             ' the outlet choice without touching the button.
             __w.Write("'.trim();" & vbCrLf & "            $('#btnClose').hide();" & vbCrLf & "        }" & vbCrLf & "        else {" & vbCrLf & "            OutCode = '")
             __w.Write(Me.Session("OutletCode"))
-            Me.WriteUTF8ResourceString(__w, 7108, 514, True)
+            Me.WriteUTF8ResourceString(__w, 121, 309, True)
             __w.Write(HttpUtility.JavaScriptStringEncode(Me.Request("module")))
             __w.Write("'.trim() == 'NSPB') {" & vbCrLf & "            OutCode = '")
             __w.Write(HttpUtility.JavaScriptStringEncode(Me.Request("oucode")))
             __w.Write("'.trim();" & vbCrLf & "        }" & vbCrLf & "        else {" & vbCrLf & "            OutCode = '")
             __w.Write(Me.Session("OutletCode"))
-            Me.WriteUTF8ResourceString(__w, 7622, 3330, True)
+            Me.WriteUTF8ResourceString(__w, 430, 484, True)
         End Sub
 
         <System.Diagnostics.DebuggerNonUserCode()>
@@ -161,15 +161,15 @@ Namespace ASP
             Dim __search As HtmlInputText
             Dim __list As HtmlGenericControl
             Dim __parser As IParserAccessor = CType(__ctrl, IParserAccessor)
-            ' Offsets continue from the head script: 10952 is 7622+3330, 12587 is 10952+1635, and
-            ' the closing chunk ends at 12587+954.
-            __parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(10952, 1635, True))
+            ' Offsets continue from the head script: 914 is 430+484, 1105 is 914+191, and
+            ' the closing chunk ends at 1105+37.
+            __parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(914, 191, True))
             __search = Me.__BuildControltxtSearch()
             __parser.AddParsedSubObject(__search)
             __parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                        </div>" & vbCrLf & "                    </div>" & vbCrLf & vbCrLf & "                    <div style=""margin-left: 0%; width: 100%; box-sizing: border-box"">" & vbCrLf & "                        "))
             __list = Me.__BuildControlRequestList()
             __parser.AddParsedSubObject(__list)
-            __parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(12587, 954, True))
+            __parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(1105, 37, True))
         End Sub
 
         <System.Diagnostics.DebuggerNonUserCode()>

@@ -1,0 +1,6 @@
+CREATE TABLE RelieveRequest (
+    RequestNo NVARCHAR(20) NOT NULL PRIMARY KEY,
+    OutletCode NVARCHAR(10) NOT NULL,
+    RequestDate DATETIME NOT NULL,
+    PatientName NVARCHAR(100) NOT NULL
+);
