@@ -16,7 +16,7 @@ nginx -p "$PWD"/.run/ -c "$PWD"/nginx.conf &
 pids="$pids $!"
 site=http://127.0.0.1:8088
 for try in $(seq 60); do
-  curl -sf -o /dev/null $site/css/EMRStyle.css && (: </dev/tcp/127.0.0.1/14330) 2>/dev/null && break
+  (: </dev/tcp/127.0.0.1/8088 </dev/tcp/127.0.0.1/9088 </dev/tcp/127.0.0.1/14330) 2>/dev/null && break
   sleep 1
 done
 if [ "$1" = test ]; then
